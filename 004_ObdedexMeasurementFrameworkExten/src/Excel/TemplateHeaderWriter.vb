@@ -1,0 +1,127 @@
+Namespace Excel
+    ''' <summary>
+    ''' Writes header cells and names each one with a token so later writes can find it.
+    ''' _headerIndex counts newly created header positions for the life of this instance.
+    ''' </summary>
+    Public Class TemplateHeaderWriter
+
+        Private _excelInstance As InteropWrapper
+        Private _headerIndex As Integer
+
+        Public Sub New(ByVal excelInstance As InteropWrapper)
+            _excelInstance = excelInstance
+            _headerIndex = 0
+        End Sub
+
+        Public Sub AddHeader(ByVal dataItemInfos As List(Of ExportDataItemInfo), ByVal unitFormat As ExportUnitFormat, ByVal useHierarchicalIndex As Boolean)
+            For Each itemInfo As ExportDataItemInfo In dataItemInfos
+                WriteHeaderToRange(itemInfo, unitFormat, useHierarchicalIndex)
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Writes the caption, the sensor label and the unit handling for one item.
+        ''' </summary>
+        Private Sub WriteHeaderToRange(ByVal dataItemInfo As ExportDataItemInfo, ByVal unitFormat As ExportUnitFormat, ByVal useHierarchicalIndex As Boolean)
+            Dim seemsLikeStringSucks As String
+
+            ' Only one kind of index column is written: the hierarchical index when
+            ' useHierarchicalIndex is set, otherwise the plain index.
+            If (useHierarchicalIndex AndAlso dataItemInfo.Type = "ItemTypeIndex") OrElse (Not useHierarchicalIndex AndAlso dataItemInfo.Type = "MeasurementHierarchicalIndex") Then
+                Return
+            End If
+            Dim label As String
+            label = TokenConverter.ConvertToNewToken(dataItemInfo)
+
+            Dim newCaptionRange As ExcelRange
+            ' Reuses a range the template already names with this token, otherwise takes the next
+            ' empty range.
+            newCaptionRange = NameNewRangeWithToken(label)
+
+            If dataItemInfo.Type = "ItemTypeStartTime" Then
+                ' The start-time column gets only a caption and no sensor label cell. A Nothing
+                ' label is written as an empty string.
+                seemsLikeStringSucks = If(dataItemInfo.Label <> Nothing, dataItemInfo.Label, "")
+                _excelInstance.InsertToRange(seemsLikeStringSucks, newCaptionRange)
+            Else
+                _excelInstance.InsertToRange(dataItemInfo.Label, newCaptionRange)
+                Dim sensorTitleCell As ExcelRange
+                ' The sensor label goes at x offset 1 from the caption, and the integrated unit at
+                ' x offset 2.
+                sensorTitleCell = _excelInstance.GetExcelRangeByOffset(newCaptionRange, 1, 0)
+                seemsLikeStringSucks = If(dataItemInfo.SensorLabel <> Nothing, dataItemInfo.SensorLabel, "")
+                _excelInstance.InsertToRange(seemsLikeStringSucks, sensorTitleCell)
+            End If
+
+            ' Format value 0 gives the unit its own named range, labelled "Unit". Integrated only
+            ' names the cell two steps past the caption with the unit token. Other formats add no
+            ' unit.
+            If unitFormat = 0 Then
+                Dim unitLabelToken As String = TokenConverter.ConvertToNewUnitColToken(dataItemInfo)
+                If unitLabelToken IsNot String.Empty Then
+                    Dim unitNameRange As ExcelRange = NameNewRangeWithToken(unitLabelToken)
+                    _excelInstance.InsertToRange("Unit", unitNameRange)
+                End If
+            ElseIf unitFormat = ExportUnitFormat.Integrated Then
+                Dim unitToken As String = TokenConverter.ConvertToNewUnitToken(dataItemInfo)
+                If unitToken IsNot String.Empty Then
+                    Dim toBeNamedRange As ExcelRange = _excelInstance.GetExcelRangeByOffset(newCaptionRange, 2, 0)
+                    NameRangeWithToken(toBeNamedRange, unitToken)
+                End If
+            End If
+        End Sub
+
+        Private Function NameNewRangeWithToken(ByVal token As String) As ExcelRange
+            ' InvertOrientation(Vertical) always yields Horizontal, so the search for a free
+            ' header range runs horizontally.
+            Dim templateUnitRange As ExcelRange = GetRangeOrNew(token, InvertOrientation(ExportFormatOrientation.Vertical))
+            ' A ParentName already set on a reused range is kept. Only unnamed ranges take the
+            ' token.
+            If (templateUnitRange.ParentName Is String.Empty) Then
+                templateUnitRange.ParentName = token
+            End If
+            _excelInstance.NameRange(token, templateUnitRange)
+            Return templateUnitRange
+        End Function
+
+        Private Sub NameRangeWithToken(ByVal range As ExcelRange, ByVal token As String)
+            If (range.ParentName Is String.Empty) Then
+                range.ParentName = token
+            End If
+            _excelInstance.NameRange(token, range)
+        End Sub
+
+        Private Function GetRangeOrNew(ByVal token As String, ByVal orientation As ExportFormatOrientation) As ExcelRange
+
+            If _excelInstance.NamedRanges.NamedRanges.ContainsKey(token) Then
+                Return _excelInstance.NamedRanges.NamedRanges(token)
+            End If
+
+            ' Each new header starts its search at (_headerIndex, 1), and the index then advances,
+            ' so the third new token starts at (2, 1).
+            Dim newHead As New ExcelRange() With _
+                {.ParentName = "", _
+                .Value = "", _
+                .Position = New ExcelRangePosition(_headerIndex, 1)}
+
+            _headerIndex += 1
+            Dim outRange As ExcelRange = _excelInstance.GetNextEmptyRange(newHead, orientation, 0)
+
+            Return outRange
+        End Function
+
+        ''' <summary>
+        ''' Auto maps to Vertical and Vertical maps to Horizontal. Any other value, Horizontal
+        ''' included, is returned unchanged.
+        ''' </summary>
+        Private Function InvertOrientation(ByVal orientation As ExportFormatOrientation) As ExportFormatOrientation
+            If orientation = ExportFormatOrientation.Auto Then
+                orientation = ExportFormatOrientation.Vertical
+            ElseIf orientation = ExportFormatOrientation.Vertical Then
+                orientation = ExportFormatOrientation.Horizontal
+            End If
+            Return orientation
+        End Function
+
+    End Class
+End Namespace
