@@ -1,7 +1,6 @@
 using System.ComponentModel.Design;
 using System.Diagnostics;
 using System.Runtime.CompilerServices;
-using Obdedex.Logging.ADO.Logging.LogWrapper.Impl;
 using Obdedex.LogWrapper.Base;
 
 namespace Obdedex.LogWrapper {
