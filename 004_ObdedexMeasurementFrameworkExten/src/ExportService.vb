@@ -19,6 +19,7 @@ End Enum
 Public Enum ExportFormatOrientation
   Horizontal
   Vertical
+  Auto
 End Enum
 
 ''' <summary>

@@ -43,7 +43,7 @@ Namespace Excel
                     Case GetType(NewFile)
                         OpenExcelApplication()
                     Case GetType(Template)
-                        OpenExcelApplication(DirectCast(modus, Template).TemplatePath)
+                        OpenExcelApplication(DirectCast(modus, Template).SelectedTemplate)
                     Case GetType(CustomFile)
                         OpenExcelApplication(DirectCast(modus, CustomFile).FilePath)
                     Case GetType(RunningInstance)
@@ -81,7 +81,7 @@ Namespace Excel
                     OpenExcelApplication(DirectCast(streamModus.Target, CustomFile).FilePath)
                     Return
                 Case GetType(Template)
-                    OpenExcelApplication(DirectCast(streamModus.Target, Template).TemplatePath)
+                    OpenExcelApplication(DirectCast(streamModus.Target, Template).SelectedTemplate)
                     Return
                 Case GetType(RunningInstance)
                     FetchOpenExcelApplication(DirectCast(streamModus.Target, RunningInstance).InstanceName)

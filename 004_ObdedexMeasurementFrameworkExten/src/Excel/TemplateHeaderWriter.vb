@@ -7,13 +7,15 @@ Namespace Excel
 
         Private _excelInstance As InteropWrapper
         Private _headerIndex As Integer
+        Private _orientation As ExportFormatOrientation = ExportFormatOrientation.Vertical
 
         Public Sub New(ByVal excelInstance As InteropWrapper)
             _excelInstance = excelInstance
             _headerIndex = 0
         End Sub
 
-        Public Sub AddHeader(ByVal dataItemInfos As List(Of ExportDataItemInfo), ByVal unitFormat As ExportUnitFormat, ByVal useHierarchicalIndex As Boolean)
+        Public Sub AddHeader(ByVal dataItemInfos As List(Of ExportDataItemInfo), ByVal unitFormat As ExportUnitFormat, ByVal useHierarchicalIndex As Boolean, Optional ByVal orientation As ExportFormatOrientation = ExportFormatOrientation.Vertical)
+            _orientation = orientation
             For Each itemInfo As ExportDataItemInfo In dataItemInfos
                 WriteHeaderToRange(itemInfo, unitFormat, useHierarchicalIndex)
             Next
@@ -46,9 +48,8 @@ Namespace Excel
             Else
                 _excelInstance.InsertToRange(dataItemInfo.Label, newCaptionRange)
                 Dim sensorTitleCell As ExcelRange
-                ' The sensor label goes at x offset 1 from the caption, and the integrated unit at
-                ' x offset 2.
-                sensorTitleCell = _excelInstance.GetExcelRangeByOffset(newCaptionRange, 1, 0)
+                ' The sensor label goes one step past the caption, and the integrated unit two steps.
+                sensorTitleCell = GetRangeAlongHeader(newCaptionRange, 1)
                 seemsLikeStringSucks = If(dataItemInfo.SensorLabel <> Nothing, dataItemInfo.SensorLabel, "")
                 _excelInstance.InsertToRange(seemsLikeStringSucks, sensorTitleCell)
             End If
@@ -65,16 +66,16 @@ Namespace Excel
             ElseIf unitFormat = ExportUnitFormat.Integrated Then
                 Dim unitToken As String = TokenConverter.ConvertToNewUnitToken(dataItemInfo)
                 If unitToken IsNot String.Empty Then
-                    Dim toBeNamedRange As ExcelRange = _excelInstance.GetExcelRangeByOffset(newCaptionRange, 2, 0)
+                    Dim toBeNamedRange As ExcelRange = GetRangeAlongHeader(newCaptionRange, 2)
                     NameRangeWithToken(toBeNamedRange, unitToken)
                 End If
             End If
         End Sub
 
         Private Function NameNewRangeWithToken(ByVal token As String) As ExcelRange
-            ' InvertOrientation(Vertical) always yields Horizontal, so the search for a free
-            ' header range runs horizontally.
-            Dim templateUnitRange As ExcelRange = GetRangeOrNew(token, InvertOrientation(ExportFormatOrientation.Vertical))
+            ' Headers run across the data's orientation: along a row for Vertical data, down a
+            ' column for Horizontal data.
+            Dim templateUnitRange As ExcelRange = GetRangeOrNew(token, InvertOrientation(_orientation))
             ' A ParentName already set on a reused range is kept. Only unnamed ranges take the
             ' token.
             If (templateUnitRange.ParentName Is String.Empty) Then
@@ -97,12 +98,12 @@ Namespace Excel
                 Return _excelInstance.NamedRanges.NamedRanges(token)
             End If
 
-            ' Each new header starts its search at (_headerIndex, 1), and the index then advances,
-            ' so the third new token starts at (2, 1).
+            ' Each new header starts its search at (_headerIndex, 1), or (1, _headerIndex) for
+            ' Horizontal data, and the index then advances, so the third new token starts at (2, 1).
             Dim newHead As New ExcelRange() With _
                 {.ParentName = "", _
                 .Value = "", _
-                .Position = New ExcelRangePosition(_headerIndex, 1)}
+                .Position = If(_orientation = ExportFormatOrientation.Horizontal, New ExcelRangePosition(1, _headerIndex), New ExcelRangePosition(_headerIndex, 1))}
 
             _headerIndex += 1
             Dim outRange As ExcelRange = _excelInstance.GetNextEmptyRange(newHead, orientation, 0)
@@ -111,14 +112,25 @@ Namespace Excel
         End Function
 
         ''' <summary>
-        ''' Auto maps to Vertical and Vertical maps to Horizontal. Any other value, Horizontal
-        ''' included, is returned unchanged.
+        ''' The cell steps past the caption: below it for Vertical data, right of it for Horizontal.
+        ''' </summary>
+        Private Function GetRangeAlongHeader(ByVal captionRange As ExcelRange, ByVal steps As Integer) As ExcelRange
+            If _orientation = ExportFormatOrientation.Horizontal Then
+                Return _excelInstance.GetExcelRangeByOffset(captionRange, 0, steps)
+            End If
+            Return _excelInstance.GetExcelRangeByOffset(captionRange, steps, 0)
+        End Function
+
+        ''' <summary>
+        ''' Auto maps to Vertical, Vertical to Horizontal and Horizontal to Vertical.
         ''' </summary>
         Private Function InvertOrientation(ByVal orientation As ExportFormatOrientation) As ExportFormatOrientation
             If orientation = ExportFormatOrientation.Auto Then
                 orientation = ExportFormatOrientation.Vertical
             ElseIf orientation = ExportFormatOrientation.Vertical Then
                 orientation = ExportFormatOrientation.Horizontal
+            ElseIf orientation = ExportFormatOrientation.Horizontal Then
+                orientation = ExportFormatOrientation.Vertical
             End If
             Return orientation
         End Function
