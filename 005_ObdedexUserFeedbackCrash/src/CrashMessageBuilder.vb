@@ -38,7 +38,6 @@ Public Class CrashMessageBuilder
 	Private _result As CrashMessageBuilderResult
 
 	Private _settings As ApplicationSettingsBase
-	Private _application As System.Windows.Application
 
 	Public Event CrashMessageBuildingFinished As EventHandler(Of CrashMessageBuilderEventArgs)
 

@@ -7,6 +7,7 @@ Public Class CrashWindowForms
 		InitializeComponent()
 
 		' Add any initialization after the InitializeComponent() call.
+		Text = My.Resources.CrashScreenTitle
 
 	End Sub
 
@@ -16,23 +17,30 @@ Public Class CrashWindowForms
 
 	Public Event SendToCloud As EventHandler
 
-	Public Event SendByMail As EventHandler
+	Public Event SendByMail As EventHandler Implements ICrashWindow.SendByMail
+
+	Public Event Showed As EventHandler Implements ICrashWindow.Showed
+
+	Public Event MessageUpdated As EventHandler Implements ICrashWindow.MessageUpdated
+
+	Private _xmlView As System.Xml.Linq.XDocument
 
 	Public Property Heading As String Implements ICrashWindow.Heading
 		Get
-			Throw New NotImplementedException
+			Return LabelHeading.Text
 		End Get
 		Set(value As String)
-			Throw New NotImplementedException
+			LabelHeading.Text = value
 		End Set
 	End Property
 
 	Public Property Message As String
 		Get
-			Throw New NotImplementedException
+			Return TextBoxMessage.Text
 		End Get
 		Set(value As String)
-			Throw New NotImplementedException
+			TextBoxMessage.Text = value
+			RaiseEvent MessageUpdated(Me, New EventArgs())
 		End Set
 	End Property
 
@@ -47,11 +55,20 @@ Public Class CrashWindowForms
 	End Sub
 
 	Public Sub Close() Implements ICrashWindow.Close
-		Throw New NotImplementedException
+		MyBase.Close()
 	End Sub
 
+	''' <summary>
+	''' Any thread may call it; the values are applied on the window's thread.
+	''' </summary>
 	Public Sub SetResult(ByVal result As CrashMessageBuilderResult) Implements ICrashWindow.SetResult
-		Throw New NotImplementedException
+		If InvokeRequired Then
+			Invoke(New Action(Sub() SetResult(result)))
+			Return
+		End If
+		Message = result.Message.ToString
+		Heading = result.Heading
+		_xmlView = result.XmlView
 	End Sub
 
 	''' <summary>
@@ -67,7 +84,29 @@ Public Class CrashWindowForms
 	''' </summary>
 	ReadOnly Property Message1 As System.Xml.Linq.XDocument Implements ICrashWindow.Message
 		Get
-			Throw New NotImplementedException
+			Return _xmlView
 		End Get
 	End Property
+
+	Private Sub CrashWindowFormsShown(sender As Object, e As EventArgs) Handles Me.Shown
+		RaiseEvent Showed(Me, New EventArgs())
+	End Sub
+
+	Private Sub CrashWindowFormsClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+		RaiseEvent Closed1(Me, e)
+	End Sub
+
+	Private Sub ButtonDontSendReportClick(sender As Object, e As EventArgs) Handles ButtonDontSendReport.Click
+		MyBase.Close()
+	End Sub
+
+	Private Sub ButtonCreateAndSendReportClick(sender As Object, e As EventArgs) Handles ButtonCreateAndSendReport.Click
+		' As in the WPF window: disabled first, so a second click cannot start another send.
+		ButtonCreateAndSendReport.Enabled = False
+		RaiseEvent SendByMail(Me, New EventArgs())
+	End Sub
+
+	Private Sub ButtonCopyToClipboardClick(sender As Object, e As EventArgs) Handles ButtonCopyToClipboard.Click
+		RaiseEvent CopyToClipboard(sender, e)
+	End Sub
 End Class

@@ -14,7 +14,11 @@ Partial Public Class CrashWindowWPF
 
     Public Event SendToCloud As EventHandler
 
-    Public Event SendByMail As EventHandler
+    Public Event SendByMail As EventHandler Implements ICrashWindow.SendByMail
+
+    Public Event Showed As EventHandler Implements ICrashWindow.Showed
+
+    Public Event MessageUpdated As EventHandler Implements ICrashWindow.MessageUpdated
 
     Private _xmlview As XDocument
 
@@ -58,6 +62,7 @@ Partial Public Class CrashWindowWPF
         Set(ByVal value As String)
             ' Unlike Heading, this calls SetValue directly, so it must run on the window's thread.
             SetValue(MessageProperty, value)
+            RaiseEvent MessageUpdated(Me, New EventArgs())
         End Set
     End Property
 
@@ -111,6 +116,7 @@ Partial Public Class CrashWindowWPF
                                                                            Topmost = True
                                                                            If Not _isClosed Then
                                                                                MyBase.Show()
+                                                                               RaiseEvent Showed(Me, New EventArgs())
                                                                            End If
                                                                        End Sub))
     End Sub
@@ -119,6 +125,7 @@ Partial Public Class CrashWindowWPF
         ' Invoke waits until the modal dialog ends. Closing the window exits the process, so this
         ' call does not return normally.
         Dispatcher.Invoke(DispatcherPriority.DataBind, New Action(Sub()
+                                                                      RaiseEvent Showed(Me, New EventArgs())
                                                                       MyBase.ShowDialog()
                                                                   End Sub))
     End Sub
