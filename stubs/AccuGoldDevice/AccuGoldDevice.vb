@@ -13,10 +13,6 @@ Public Class MultiSensorCalibration
         _Name = name
         _AFCombination = afCombination
     End Sub
-
-    Public Overrides Function ToString() As String
-        Return Name
-    End Function
 End Class
 
 Public Class AccuGoldDevice

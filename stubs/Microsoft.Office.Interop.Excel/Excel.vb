@@ -46,20 +46,12 @@ Public Class Application
 End Class
 
 Public Class Workbooks
-    Implements IEnumerable(Of Workbook)
-
     Private ReadOnly _application As Application
     Private ReadOnly _books As New List(Of Workbook)
 
     Friend Sub New(ByVal application As Application)
         _application = application
     End Sub
-
-    Public ReadOnly Property Count As Integer
-        Get
-            Return _books.Count
-        End Get
-    End Property
 
     ''' <summary>
     ''' 1-based, as in Excel.
@@ -119,14 +111,6 @@ Public Class Workbooks
             _application.ActiveWorkbook = _books.LastOrDefault()
         End If
     End Sub
-
-    Public Function GetEnumerator() As IEnumerator(Of Workbook) Implements IEnumerable(Of Workbook).GetEnumerator
-        Return _books.GetEnumerator()
-    End Function
-
-    Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return GetEnumerator()
-    End Function
 End Class
 
 Public Class Workbook
@@ -257,10 +241,7 @@ Public Class Range
     ''' <summary>
     ''' Setting a name defines it in the workbook for this cell, moving it if it already exists.
     ''' </summary>
-    Public Property Name As Object
-        Get
-            Return Worksheet.Parent.Names.FirstOrDefault(Function(n) n.RefersToRange IsNot Nothing AndAlso n.RefersToRange.Row = Row AndAlso n.RefersToRange.Column = Column AndAlso n.RefersToRange.Worksheet Is Worksheet)
-        End Get
+    Public WriteOnly Property Name As Object
         Set(value As Object)
             Worksheet.Parent.Names.Add(CStr(value), "=" & Worksheet.Name & "!" & Address, Worksheet.Parent)
         End Set
