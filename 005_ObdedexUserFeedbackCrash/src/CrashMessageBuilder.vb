@@ -381,6 +381,8 @@ Public Class CrashMessageBuilder
 		If t.[GetType]() Is GetType(FileTarget) Then
 			Dim fileTarget As FileTarget = CType(t, FileTarget)
 			s.Append(String.Format(CultureInfo.InvariantCulture, ": " & vbCrLf & vbTab & " {0} " & vbCrLf & vbTab & " ({1})", fileTarget.FileName, GetRealNLogFilename(fileTarget.FileName.ToString())) & vbCrLf)
+		Else
+			s.AppendLine()
 		End If
 	End Sub
 
@@ -429,6 +431,7 @@ Public Class CrashMessageBuilder
 			s.Append(" - ")
 			s.Append(settingValue.SerializedValue.ToString())
 		End If
+		s.AppendLine()
 	End Sub
 #Region "Build XMLView"
 	Private Function BuildXMLView(ByVal ex As Exception) As XDocument

@@ -57,6 +57,8 @@ Public Class CrashReportTests
     Public Sub ReportHoldsExceptionChainSystemSettingsAndLogTargets()
         Dim config As New LoggingConfiguration()
         config.AddTarget(New FileTarget("file") With {.FileName = "/tmp/logs/app.log"})
+        config.AddTarget(New ConsoleTarget("console"))
+        config.AddTarget(New MemoryTarget("memory"))
         LogManager.Configuration = config
         Dim settings As New ReportSettings With {.Color = "blue", .RecentFiles = New StringCollection From {"one.agx", "two.agx"}}
         Try
@@ -68,6 +70,11 @@ Public Class CrashReportTests
                                   "Loaded Assemblies:", "mscorlib", "Current System Infos:", "Application Settings:", "Color - blue",
                                   "RecentFiles - ", "    one.agx", "    two.agx", "NLog Logging Targets:", "file", "app.log"}
                 Assert.Contains(expected, text)
+            Next
+            ' One setting a line, one log target a line.
+            Dim lines = text.Split({vbCrLf, vbLf}, StringSplitOptions.None)
+            For Each expected In {"Color - blue - blue", "NLog.Targets.ConsoleTarget - console", "NLog.Targets.MemoryTarget - memory"}
+                Assert.Contains(expected, lines)
             Next
             Dim content = result.XmlView.Root.Element("Content")
             Assert.Contains("Disk full", content.Element("Exception").Value)

@@ -89,7 +89,7 @@ Public Class Installer
             ' The file exists only after GetFilename has created it from CUSTOMLOG; without
             ' that parameter the name is Nothing and nothing is written.
             If File.Exists(filename) Then
-                My.Computer.FileSystem.WriteAllText(filename, message, True)
+                My.Computer.FileSystem.WriteAllText(filename, message & vbCrLf, True)
             End If
         Catch ex As Exception
             ' A failed log write shows a box instead of stopping the installer step.

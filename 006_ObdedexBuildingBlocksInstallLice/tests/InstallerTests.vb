@@ -67,6 +67,8 @@ Public Class InstallerTests
         For Each expected In {"Install entered.", "Install exited.", "Commit entered.", "appname: " & _appName, "The licenses were installed.", "Commit exited."}
             Assert.Contains(expected, customLog)
         Next
+        ' One message a line.
+        Assert.Contains("Install entered." & vbCrLf & "Install exited." & vbCrLf & "Commit entered." & vbCrLf, customLog)
     End Sub
 
     <Fact>
@@ -94,7 +96,7 @@ Public Class InstallerTests
 
         Assert.Contains("An error occurred while installing the licenses: ", logged)
         Assert.Contains("appName", logged)
-        Assert.EndsWith("Commit exited.", File.ReadAllText(_log))
+        Assert.EndsWith("Commit exited." & vbCrLf, File.ReadAllText(_log))
     End Sub
 
     <Fact>

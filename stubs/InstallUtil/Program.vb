@@ -11,7 +11,7 @@ Module Program
         Dim parameters As New List(Of String)
         Dim assemblies As New List(Of String)
         For Each arg In args
-            If arg.StartsWith("/") OrElse arg.StartsWith("-") Then
+            If (arg.StartsWith("/") OrElse arg.StartsWith("-")) AndAlso Not IO.File.Exists(arg) Then
                 parameters.Add(arg.Substring(1))
             Else
                 assemblies.Add(arg)
