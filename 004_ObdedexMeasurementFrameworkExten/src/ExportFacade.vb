@@ -43,11 +43,13 @@ Public Class ExportFacade
     End Sub
 
     ''' <summary>
-    ''' The export itself. Headers go where the workbook names them, else into the next free cells;
-    ''' after a second scan all series start on the same row (or column), and measurement n goes
-    ''' n cells past it.
+    ''' The export itself. Headers (and integrated units) go where the workbook names them, else
+    ''' into the next free cells outside the named columns (rows); the last scan moves all series
+    ''' onto the last filled row (or column), and measurement n goes n cells past it.
     ''' </summary>
     Public Sub Send(ByVal data As IEnumerable(Of SingleMeasurement), ByVal settings As Settings.Excel)
+        ' Auto lays out as Vertical.
+        Dim orientation = If(settings.FormatOrientation = ExportFormatOrientation.Auto, ExportFormatOrientation.Vertical, settings.FormatOrientation)
         _interopWrapper.OpenExcelApplication(settings)
         Dim container As New ExportDataContainer()
         container.BuildExportDataLists(data, settings)
@@ -55,20 +57,21 @@ Public Class ExportFacade
             container.RebuildExportDataItemInfos(settings)
         End If
 
-        _interopWrapper.ScanTemplateForNamedRanges(settings.FormatOrientation)
-        Call New TemplateHeaderWriter(_interopWrapper).AddHeader(container.InfoList, settings.UnitFormat, settings.UseHierarchicalIndex, settings.FormatOrientation)
-        _interopWrapper.ScanTemplateForNamedRanges(settings.FormatOrientation)
-
+        _interopWrapper.ScanTemplateForNamedRanges(orientation, False)
+        Call New TemplateHeaderWriter(_interopWrapper).AddHeader(container.InfoList, settings.UnitFormat, settings.UseHierarchicalIndex, orientation)
+        _interopWrapper.ScanTemplateForNamedRanges(orientation, False)
         If settings.UnitFormat = ExportUnitFormat.Integrated Then
             For Each info In container.InfoList
-                WriteAtOffset(TokenConverter.ConvertToNewUnitToken(info), info.Unit, 0, settings.FormatOrientation)
+                WriteAtOffset(TokenConverter.ConvertToNewUnitToken(info), info.Unit, 0, orientation)
             Next
         End If
+        _interopWrapper.ScanTemplateForNamedRanges(orientation)
+
         For rowIndex = 0 To container.ItemsList.Count - 1
             For Each item In container.ItemsList(rowIndex)
-                WriteAtOffset(TokenConverter.ConvertToNewToken(item.Info), item.Value, rowIndex + 1, settings.FormatOrientation)
+                WriteAtOffset(TokenConverter.ConvertToNewToken(item.Info), item.Value, rowIndex + 1, orientation)
                 If settings.UnitFormat = ExportUnitFormat.Separated Then
-                    WriteAtOffset(TokenConverter.ConvertToNewUnitColToken(item.Info), item.Info.Unit, rowIndex + 1, settings.FormatOrientation)
+                    WriteAtOffset(TokenConverter.ConvertToNewUnitColToken(item.Info), item.Info.Unit, rowIndex + 1, orientation)
                 End If
             Next
         Next

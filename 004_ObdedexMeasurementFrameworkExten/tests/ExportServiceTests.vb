@@ -26,18 +26,18 @@ Public Class ExportServiceTests
         Return New MeasurementItemIdentifierTriple(Device, Sensor, itemType)
     End Function
 
-    Private Shared Function Measurements() As List(Of SingleMeasurement)
-        Return Enumerable.Range(0, 3).Select(Function(i) New SingleMeasurement(i, {
+    Private Shared Function Measurements(first As Integer, count As Integer) As List(Of SingleMeasurement)
+        Return Enumerable.Range(first, count).Select(Function(i) New SingleMeasurement(i, {
             New MeasurementItem(Triple(StartTime), New Date(2024, 5, 1, 9, i, 0), Nothing),
             New MeasurementItem(Triple(Dose), 1.25 * (i + 1), "mGy"),
             New MeasurementItem(Triple(Ratio), 12.5 + i, "%"),
             New MeasurementItem(Triple(Wave), New Double() {0.1, 0.2}, "mGy/s")})).ToList()
     End Function
 
-    Private Shared Function Export(wrapper As InteropExcelWrapper, settings As Settings.Excel) As Exception
+    Private Shared Function Export(wrapper As InteropExcelWrapper, settings As Settings.Excel, Optional first As Integer = 0, Optional count As Integer = 3) As Exception
         Dim done As New ManualResetEvent(False)
         Dim failure As Exception = New Exception("callback not called")
-        Call New ExportService(wrapper).Export(settings, Measurements(), Sub(e)
+        Call New ExportService(wrapper).Export(settings, Measurements(first, count), Sub(e)
                                                                             failure = e
                                                                             done.Set()
                                                                         End Sub)
@@ -56,10 +56,14 @@ Public Class ExportServiceTests
         Return settings
     End Function
 
-    <Fact>
-    Public Sub ExportsVerticalWithSeparatedUnitsAndSkipsWaves()
+    <Theory>
+    <InlineData(ExportFormatOrientation.Vertical)>
+    <InlineData(ExportFormatOrientation.Auto)>
+    Public Sub ExportsVerticalWithSeparatedUnitsAndSkipsWaves(orientation As ExportFormatOrientation)
         Dim wrapper As New InteropExcelWrapper()
-        Assert.Null(Export(wrapper, Standard()))
+        Dim settings = Standard()
+        settings.FormatOrientation = orientation
+        Assert.Null(Export(wrapper, settings))
         Assert.Equal({"Index|Start time|Dose|Unit|Ratio|",
                       "||MS 1||MS 1|",
                       "1|" & New Date(2024, 5, 1, 9, 0, 0).ToString() & "|1.25|mGy|0.125|",
@@ -123,6 +127,38 @@ Public Class ExportServiceTests
         settings.UnitFormat = ExportUnitFormat.Integrated
         Assert.Null(Export(wrapper, settings))
         Assert.Equal({"Dose", "MS 1", "mGy", "1.25", "2.5"}, Cells(wrapper, "Data", 9, 3).Skip(4).Select(Function(row) row.Split("|"c)(2)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub NewHeadersKeepOutOfTheColumnsTheTemplateNames()
+        Dim file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xlsx")
+        Using book As New XLWorkbook()
+            Dim sheet = book.AddWorksheet("Log")
+            book.NamedRanges.Add("StartTime", sheet.Range("A3"))
+            book.NamedRanges.Add("MS1Dose", sheet.Range("B3"))
+            book.SaveAs(file)
+        End Using
+        Dim wrapper As New InteropExcelWrapper()
+        Dim settings = Standard()
+        settings.SelectedModus = New CustomFile With {.FilePath = file}
+        settings.IncludeIndex = False
+        settings.ResultsProfile = ExportResultsProfil.Profile
+        settings.Triples = {Triple(StartTime), Triple(Dose)}
+        Assert.Null(Export(wrapper, settings))
+        Assert.Equal({"||Unit", "||", "Start time|Dose|", "|MS 1|", New Date(2024, 5, 1, 9, 0, 0).ToString() & "|1.25|mGy"}, Cells(wrapper, "Log", 5, 3))
+    End Sub
+
+    <Theory>
+    <InlineData(ExportUnitFormat.Separated, "")>
+    <InlineData(ExportUnitFormat.Integrated, "mGy|")>
+    Public Sub SecondStreamExportGoesBelowTheRowsOfTheFirst(unitFormat As ExportUnitFormat, unitRow As String)
+        Dim wrapper As New InteropExcelWrapper()
+        Dim settings = Standard()
+        settings.UnitFormat = unitFormat
+        settings.SelectedModus = New Modus.Stream()
+        Assert.Null(Export(wrapper, settings))
+        Assert.Null(Export(wrapper, settings, 3, 2))
+        Assert.Equal("Dose|MS 1|" & unitRow & "1.25|2.5|3.75|5|6.25", String.Join("|", Cells(wrapper, "Sheet1", 9, 3).Select(Function(row) row.Split("|"c)(2))).TrimEnd("|"c))
     End Sub
 
     <Fact>

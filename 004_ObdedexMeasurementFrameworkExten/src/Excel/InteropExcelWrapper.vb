@@ -106,9 +106,10 @@ Partial Public Class InteropExcelWrapper
     ''' <summary>
     ''' The first pass finds the largest offset over all named ranges. The second pass applies that
     ''' single value to every range, so all series start on the same row or column. ResetList runs
-    ''' first so ranges from an earlier template do not remain.
+    ''' first so ranges from an earlier template do not remain. Without alignToData the ranges stay
+    ''' where the workbook names them.
     ''' </summary>
-    Public Overrides Sub ScanTemplateForNamedRanges(ByVal orientation As ExportFormatOrientation)
+    Public Overrides Sub ScanTemplateForNamedRanges(ByVal orientation As ExportFormatOrientation, Optional ByVal alignToData As Boolean = True)
         Dim tempRangeList = GetAllNamedRanges()
         Dim maxOffset As Integer = 0
         _namedRanges.ResetList()
@@ -116,6 +117,7 @@ Partial Public Class InteropExcelWrapper
             maxOffset = GetMaxOffset(tempRange.Value, maxOffset, orientation)
             _namedRanges.BookmarkNamedRange(tempRange.Value)
         Next
+        If Not alignToData Then Return
         For Each namedRange As KeyValuePair(Of String, ExcelRange) In _namedRanges.NamedRanges
             namedRange.Value.Position = UpdateRange(namedRange.Value, maxOffset, orientation)
         Next

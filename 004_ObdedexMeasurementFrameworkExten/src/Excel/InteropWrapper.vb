@@ -97,7 +97,7 @@ Namespace Excel
 
         Protected Friend MustOverride Sub FetchOpenExcelApplication(ByVal instanceName As String)
 
-        Public MustOverride Sub ScanTemplateForNamedRanges(ByVal orientation As ExportFormatOrientation)
+        Public MustOverride Sub ScanTemplateForNamedRanges(ByVal orientation As ExportFormatOrientation, Optional ByVal alignToData As Boolean = True)
 
         Public MustOverride Function GetNextEmptyRange(ByVal fromRange As ExcelRange, ByVal orientation As ExportFormatOrientation, ByVal offset As Integer) As ExcelRange
 

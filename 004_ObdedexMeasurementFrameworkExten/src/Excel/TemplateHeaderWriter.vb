@@ -107,6 +107,10 @@ Namespace Excel
 
             _headerIndex += 1
             Dim outRange As ExcelRange = _excelInstance.GetNextEmptyRange(newHead, orientation, 0)
+            ' A new header keeps out of the columns (rows) that the workbook's named headers use.
+            While _excelInstance.NamedRanges.NamedRanges.Values.Any(Function(named) named.WorksheetName = outRange.WorksheetName AndAlso If(orientation = ExportFormatOrientation.Horizontal, named.Position.XColumn = outRange.Position.XColumn, named.Position.YRow = outRange.Position.YRow))
+                outRange = _excelInstance.GetNextEmptyRange(outRange, orientation, 0)
+            End While
 
             Return outRange
         End Function
