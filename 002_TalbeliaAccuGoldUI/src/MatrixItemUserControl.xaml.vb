@@ -41,6 +41,21 @@ Public Class MatrixItemUserControl
 
     Private Sub InitHandlers()
         AddHandler Me.SizeChanged, AddressOf OnSizeChanged
+        AddHandler Me.DataContextChanged, AddressOf OnDataContextChanged
+    End Sub
+
+    ''' <summary>
+    ''' The tile's DataContext is a measurement item of the matrix: value and unit are written as
+    ''' the item's format writes them (the labels are bound in the XAML).
+    ''' </summary>
+    Private Sub OnDataContextChanged(sender As Object, e As DependencyPropertyChangedEventArgs)
+        Dim item = TryCast(DataContext, Obdedex.MeasurementFramework.Measurement.MeasurementItem)
+        If item IsNot Nothing Then
+            Using formatted = Obdedex.MeasurementFramework.Formats.StandardFormatFactory.StandardFormats.Format(item).FormatToStringRepresentation(item, System.Globalization.CultureInfo.CurrentUICulture)
+                TextBlockValue.Text = formatted.Value
+                TextBlockUnit.Text = formatted.Unit
+            End Using
+        End If
     End Sub
 
 #End Region

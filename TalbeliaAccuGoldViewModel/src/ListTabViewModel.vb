@@ -1,6 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports GalaSoft.MvvmLight
 Imports GalaSoft.MvvmLight.Command
+Imports Obdedex.MeasurementFramework.Formats
 Imports Obdedex.MeasurementFramework.Measurement
 
 Namespace ViewModel
@@ -28,7 +29,21 @@ Namespace ViewModel
             Set(value As SingleMeasurement)
                 _selectedMeasurement = value
                 RaisePropertyChanged("SelectedMeasurement")
+                RaisePropertyChanged("MatrixItems")
             End Set
+        End Property
+
+        ''' <summary>
+        ''' The selected measurement's items that the matrix shows as tiles: those with a string
+        ''' representation (a wave is drawn, not written).
+        ''' </summary>
+        Public ReadOnly Property MatrixItems As List(Of MeasurementItem)
+            Get
+                If SelectedMeasurement Is Nothing Then
+                    Return New List(Of MeasurementItem)()
+                End If
+                Return SelectedMeasurement.MeasurementItemCollection.Where(Function(item) StandardFormatFactory.StandardFormats.Format(item).SupportsStringRepresentation).ToList()
+            End Get
         End Property
 
         ''' <summary>

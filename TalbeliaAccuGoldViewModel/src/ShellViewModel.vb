@@ -196,10 +196,11 @@ Namespace ViewModel
             ShowWaitCursor(True)
             Try
                 work()
-            Catch ex As Exception
-                ShowError(ex.Message, title)
-            Finally
                 ShowWaitCursor(False)
+            Catch ex As Exception
+                ' The wait cursor goes off before the error box opens over the window.
+                ShowWaitCursor(False)
+                ShowError(ex.Message, title)
             End Try
         End Sub
 

@@ -91,9 +91,12 @@ Public Class ViewModelTests
 
         shell.Commands.OpenSession.Execute(Nothing)
 
-        Assert.Equal("Open session", Assert.Single(Sent(Of ShowSimpleMessageBoxMessage)()).Title)
+        Dim box = Assert.Single(Sent(Of ShowSimpleMessageBoxMessage)())
+        Assert.Equal("Open session", box.Title)
         Assert.Single(shell.Session.Measurements)
+        ' The wait cursor is off before the error box opens.
         Assert.Equal("on,off", WaitCursorSequence())
+        Assert.Same(box, Sent(Of Object)().Last())
     End Sub
 
     <Fact>
@@ -130,6 +133,22 @@ Public Class ViewModelTests
         Assert.Same(list.Measurements(2), list.SelectedMeasurement)
         list.NavigateUpCommand.Execute(Nothing)
         Assert.Same(list.Measurements(1), list.SelectedMeasurement)
+    End Sub
+
+    <Fact>
+    Public Sub MatrixShowsTheTextItemsOfTheSelectedMeasurementButNoWave()
+        Dim list = ShellWith(1, 2).ListTabViewModel
+        Dim items = list.Measurements(1).MeasurementItemCollection
+        items.Add(New MeasurementItem(items(0).IdentifierTriple, New Double() {0.1, 0.2}, "mGy/s"))
+        Dim changed As New List(Of String)
+        AddHandler list.PropertyChanged, Sub(sender, e) changed.Add(e.PropertyName)
+        Assert.Empty(list.MatrixItems)
+
+        list.NavigateDownCommand.Execute(Nothing)
+        list.NavigateDownCommand.Execute(Nothing)
+
+        Assert.Equal({2.0}, list.MatrixItems.Select(Function(item) CDbl(item.Value)))
+        Assert.Contains("MatrixItems", changed)
     End Sub
 
     <Fact>
