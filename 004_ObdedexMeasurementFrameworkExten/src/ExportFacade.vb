@@ -59,8 +59,9 @@ Public Class ExportFacade
 
         _interopWrapper.ScanTemplateForNamedRanges(orientation, False)
         Call New TemplateHeaderWriter(_interopWrapper).AddHeader(container.InfoList, settings.UnitFormat, settings.UseHierarchicalIndex, orientation)
-        _interopWrapper.ScanTemplateForNamedRanges(orientation, False)
         If settings.UnitFormat = ExportUnitFormat.Integrated Then
+            ' Finds the unit cells the headers named, where they are.
+            _interopWrapper.ScanTemplateForNamedRanges(orientation, False)
             For Each info In container.InfoList
                 WriteAtOffset(TokenConverter.ConvertToNewUnitToken(info), info.Unit, 0, orientation)
             Next
