@@ -61,11 +61,11 @@ Public Class ExportService
   ''' <summary>
   ''' The settings to the export
   ''' </summary>
-  Private Shared _settings As SettingsBase
+  Private _settings As SettingsBase
   ''' <summary>
   ''' The data to export
   ''' </summary>
-  Private Shared _data As IEnumerable(Of SingleMeasurement)
+  Private _data As IEnumerable(Of SingleMeasurement)
   ''' <summary>
   ''' The callback to call when the export ends
   ''' </summary>
@@ -108,8 +108,6 @@ Public Class ExportService
   ''' Initializes a new instance of the <see cref="ExportService"/> class.
   ''' </summary>
   Public Sub New()
-    ' _settings and _data are Shared, so constructing any ExportService clears them for every
-    ' existing instance as well.
     _settings = Nothing
     _data = Nothing
     _excelApp = New ExportFacade()
@@ -120,8 +118,7 @@ Public Class ExportService
   ''' </summary>
   ''' <param name="interopTestWrapper">The interop test wrapper.</param>
   Public Sub New(interopTestWrapper As InteropWrapper)
-    ' This resets the shared fields just like the parameterless constructor; only the facade is
-    ' built from the given wrapper.
+    ' As the parameterless constructor; only the facade is built from the given wrapper.
     _settings = Nothing
     _data = Nothing
     _excelApp = New ExportFacade(interopTestWrapper)
@@ -137,8 +134,8 @@ Public Class ExportService
   ''' <param name="data">The data.</param>
   ''' <param name="finishedCallback">The callback executed when the export finished.</param>
   Public Sub Export(settings As SettingsBase, data As IEnumerable(Of SingleMeasurement), finishedCallback As Action(Of Exception))
-    ' All three are stored before any check, so a call that throws because an export is still
-    ' running has already replaced them.
+    ' A call while an export is still running fails before it replaces that export's fields.
+    If _backgroundworker.IsBusy AndAlso settings.Action <> ExportAction.Cancel Then Throw New InvalidOperationException("An export is still running.")
     _finishedCallback = finishedCallback
     _settings = settings
     _data = data

@@ -179,6 +179,32 @@ Public Class ExportServiceTests
     End Sub
 
     <Fact>
+    Public Sub ASecondServiceLeavesTheFirstServicesExportAlone()
+        Dim wrapper As New InteropExcelWrapper()
+        Dim done As New ManualResetEvent(False)
+        Dim failure As Exception = Nothing
+        Call New ExportService(wrapper).Export(Standard(), Measurements(0, 3), Sub(e)
+                                                                                failure = e
+                                                                                done.Set()
+                                                                            End Sub)
+        Dim second As New ExportService(New InteropExcelWrapper())
+        Assert.True(done.WaitOne(30000))
+        Assert.Null(failure)
+        Assert.Equal("3", Cells(wrapper, "Sheet1", 5, 1)(4))
+    End Sub
+
+    <Fact>
+    Public Sub ContainerBuildsAgainAfterItsListsAreCleared()
+        Dim container As New ExportDataContainer()
+        container.BuildExportDataLists(Measurements(0, 1), Standard())
+        container.ClearInfoList()
+        container.ClearItemsList()
+        container.BuildExportDataLists(Measurements(0, 2), Standard())
+        Assert.Equal(2, container.ItemsList.Count)
+        Assert.Equal({"Index", "Start time", "Dose", "Ratio"}, container.InfoList.Select(Function(info) info.Label))
+    End Sub
+
+    <Fact>
     Public Sub CancelCallsBackAtOnceWithoutExport()
         Dim wrapper As New InteropExcelWrapper()
         Dim settings = Standard()

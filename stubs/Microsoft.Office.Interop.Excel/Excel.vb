@@ -38,6 +38,14 @@ Public Class Application
         _Workbooks = New Workbooks(Me)
     End Sub
 
+    ''' <summary>
+    ''' Ends this Excel: its workbooks are dropped unsaved.
+    ''' </summary>
+    Public Sub Quit()
+        _Workbooks = New Workbooks(Me)
+        ActiveWorkbook = Nothing
+    End Sub
+
     Friend Function RaiseBeforeClose(ByVal workbook As Workbook) As Boolean
         Dim cancel As Boolean = False
         RaiseEvent WorkbookBeforeClose(workbook, cancel)

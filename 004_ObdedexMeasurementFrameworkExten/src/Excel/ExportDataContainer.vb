@@ -140,11 +140,10 @@ Public Class ExportDataContainer
     End Function
 
     ''' <summary>
-    ''' Sets the field to Nothing rather than emptying it. InfoList returns Nothing until
-    ''' RebuildExportDataItemInfos assigns a new list.
+    ''' Replaces the list with a new empty one, so a list a caller still holds is left as it was.
     ''' </summary>
     Public Sub ClearInfoList()
-        _exportDataItemInfos = Nothing
+        _exportDataItemInfos = New List(Of ExportDataItemInfo)
     End Sub
 
     Public Sub ClearItemsList()

@@ -67,6 +67,7 @@ Partial Public Class InteropExcelWrapper
         ' Only checks that the Excel.Application ProgID is registered. Excel is not started.
         Dim key As RegistryKey = Registry.ClassesRoot.OpenSubKey("Excel.Application")
         If key IsNot Nothing Then
+            key.Close()
             Return True
         ElseIf key Is Nothing Then
             Return False
@@ -80,7 +81,7 @@ Partial Public Class InteropExcelWrapper
     End Sub
 
     Protected Friend Overrides Sub OpenExcelApplication(ByVal path As String)
-        If path IsNot String.Empty Then
+        If Not String.IsNullOrEmpty(path) Then
             Dim templateFactory As New TemplateFactory()
             _excelInstance = templateFactory.OpenAsExcelApplication(path)
             UpdateWindowProperties()
@@ -175,9 +176,9 @@ Partial Public Class InteropExcelWrapper
         Return GetExcelRangeFromRange(excelRange)
     End Function
 
-    Public Overrides Function GetExcelRangeByOffset(ByVal fromRange As ExcelRange, ByVal xOffset As Integer, ByVal yOffset As Integer) As ExcelRange
+    Public Overrides Function GetExcelRangeByOffset(ByVal fromRange As ExcelRange, ByVal rowOffset As Integer, ByVal columnOffset As Integer) As ExcelRange
         Dim excelRange As Microsoft.Office.Interop.Excel.Range = GetRangeFromExcelRange(fromRange)
-        excelRange = excelRange.Offset(xOffset, yOffset)
+        excelRange = excelRange.Offset(rowOffset, columnOffset)
         Return GetExcelRangeFromRange(excelRange)
     End Function
 

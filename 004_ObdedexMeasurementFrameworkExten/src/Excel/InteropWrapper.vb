@@ -101,7 +101,7 @@ Namespace Excel
 
         Public MustOverride Function GetNextEmptyRange(ByVal fromRange As ExcelRange, ByVal orientation As ExportFormatOrientation, ByVal offset As Integer) As ExcelRange
 
-        Public MustOverride Function GetExcelRangeByOffset(ByVal fromRange As ExcelRange, ByVal xOffset As Integer, ByVal yOffset As Integer) As ExcelRange
+        Public MustOverride Function GetExcelRangeByOffset(ByVal fromRange As ExcelRange, ByVal rowOffset As Integer, ByVal columnOffset As Integer) As ExcelRange
 
         Public MustOverride Sub PrintForTest()
 

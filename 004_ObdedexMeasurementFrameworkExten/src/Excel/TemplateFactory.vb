@@ -35,6 +35,7 @@ Namespace Excel
             Try
                 xlBook = xlApp.Workbooks.Open(path)
             Catch ex As Exception
+                xlApp.Quit()
                 xlApp = GetNewExcelApplication()
                 xlBook = xlApp.Workbooks(1)
             End Try
@@ -48,7 +49,7 @@ Namespace Excel
         <CLSCompliant(False)>
         Public Function GetInstanceOfTemplate(ByVal template As ExcelTemplate) As XlInterop.Application
 
-            Dim xlApp As XlInterop.Application = New XlInterop.Application()
+            Dim xlApp As XlInterop.Application = Nothing
 
             ' Plain concatenation, so TemplateDirectory must end with a separator. "Templates\" &
             ' "a.xltx" gives "Templates\a.xltx", but "Templates" gives "Templatesa.xltx".
@@ -143,6 +144,7 @@ Namespace Excel
                 While monikerEnumerator.[Next](1, monikers, numFetched) = 0
                     Dim ctx As IBindCtx = GetBindInfo()
                     If ctx IsNot Nothing Then
+                        Marshal.ReleaseComObject(ctx)
                         Try
                             Dim obj As Object = Nothing
                             runningObjectTable.GetObject(monikers(0), obj)
@@ -222,6 +224,7 @@ Namespace Excel
                 While monikerEnumerator.[Next](1, monikers, numFetched) = 0
                     Dim ctx As IBindCtx = GetBindInfo()
                     If ctx IsNot Nothing Then
+                        Marshal.ReleaseComObject(ctx)
                         output.Add(GetComInstance(runningObjectTable, monikers(0)))
                     End If
                 End While
