@@ -100,15 +100,23 @@ Public Class CrashMessageBuilder
 	''' </summary>
 	Public Sub OnExceptionOccurred(ByVal ex As Exception)
 		_result = Nothing
-		' The delegate itself is passed as the state so the callback can call EndInvoke on it.
-		_exceptionOcurred.BeginInvoke(ex, AddressOf ExceptionOcurredFinished, _exceptionOcurred)
+		' The exception is passed as the state, so the callback can still report it when building
+		' the report fails.
+		_exceptionOcurred.BeginInvoke(ex, AddressOf ExceptionOcurredFinished, ex)
 	End Sub
 
 	Private Sub ExceptionOcurredFinished(ByVal ar As IAsyncResult)
-		Dim d As ExceptionOcurredDelegate = CType(ar.AsyncState, ExceptionOcurredDelegate)
-		' EndInvoke rethrows any exception thrown while the report was being built. In that
-		' case the event is not raised.
-		Dim result As CrashMessageBuilderResult = d.EndInvoke(ar)
+		Dim result As CrashMessageBuilderResult
+		Try
+			' EndInvoke rethrows any exception thrown while the report was being built.
+			result = _exceptionOcurred.EndInvoke(ar)
+		Catch failure As Exception
+			' Then the report holds the exception and the failure, and the event is raised all the same.
+			Dim msg As New StringBuilder
+			AddException(msg, CType(ar.AsyncState, Exception))
+			AddException(msg, failure)
+			result = New CrashMessageBuilderResult With {.Heading = CType(ar.AsyncState, Exception).Message, .Message = msg, .LogFileContent = New StringBuilder, .IncludeFilesPaths = New Collection(Of String)}
+		End Try
 		' Set before the event is raised, so handlers can read Result as well as the event
 		' args.
 		_result = result
@@ -181,7 +189,11 @@ Public Class CrashMessageBuilder
 		Dim result As New StringBuilder
 		result.AppendLine("System Infos:")
 		result.AppendLine("Name: " & My.Computer.Name)
-		AppendCPUInfo(result)
+		Try
+			AppendCPUInfo(result)
+		Catch ex As Exception
+			result.Append("Error while evaluating CPU: " & ex.ToString)
+		End Try
 		result.Append(vbCrLf)
 		' Bytes divided by 1024 twice, written with invariant culture. For example, 8589934592
 		' bytes gives "8192.0000 MB".
@@ -211,19 +223,21 @@ Public Class CrashMessageBuilder
 	''' </summary>
 	Friend Shared Sub AppendCoreCount(ByVal stringBuilder As StringBuilder)
 		Dim cores = 0
-		Dim worker = New ManagementObjectSearcher("Select * from Win32_Processor")
-		For Each item As Management.ManagementBaseObject In worker.Get()
-			cores += Integer.Parse(item("NumberOfCores").ToString)
-		Next
+		Using worker As New ManagementObjectSearcher("Select * from Win32_Processor"), items As ManagementObjectCollection = worker.Get()
+			For Each item As Management.ManagementBaseObject In items
+				cores += Integer.Parse(item("NumberOfCores").ToString)
+			Next
+		End Using
 		stringBuilder.AppendLine("CPU Core Count: " & cores)
 	End Sub
 
 	Friend Shared Sub AppendCPUProcessorCount(ByVal stringBuilder As StringBuilder)
-		Dim worker = New ManagementObjectSearcher("Select * from Win32_ComputerSystem")
-		For Each item As Management.ManagementBaseObject In worker.Get()
-			' Writes one line per Win32_ComputerSystem instance.
-			stringBuilder.AppendLine("CPU Processor Count: " & item("NumberOfProcessors"))
-		Next
+		Using worker As New ManagementObjectSearcher("Select * from Win32_ComputerSystem"), items As ManagementObjectCollection = worker.Get()
+			For Each item As Management.ManagementBaseObject In items
+				' Writes one line per Win32_ComputerSystem instance.
+				stringBuilder.AppendLine("CPU Processor Count: " & item("NumberOfProcessors"))
+			Next
+		End Using
 	End Sub
 
 	''' <summary>

@@ -97,6 +97,14 @@ Public Class CrashReportTests
     End Sub
 
     <Fact>
+    Public Sub ReportThatFailsToBuildStillReportsTheException()
+        Dim result = Build(New ReportSettings With {.Color = "blue"})
+        Assert.Equal("Saving failed", result.Heading)
+        Assert.Contains("System.IO.IOException: Disk full", result.Message.ToString())
+        Assert.Contains("System.NullReferenceException", result.Message.ToString())
+    End Sub
+
+    <Fact>
     Public Sub FormsWindowShowsTheReportAndRaisesItsEvents()
         Dim window As New CrashWindowForms()
         Dim raised As New List(Of String)
