@@ -35,6 +35,8 @@ Public Class XmlSerializator
         For Each pair In dictionary
             Dim value As Object = pair.Value
             Dim key As String = pair.Key
+            ' An entry without a value is left out, as reading drops an empty element.
+            If value Is Nothing Then Continue For
 
             Dim serializer = New TypeSerializer(key, _namespace, _knownTypes)
 

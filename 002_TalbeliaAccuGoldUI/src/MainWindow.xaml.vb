@@ -271,9 +271,13 @@ Partial Public NotInheritable Class MainWindow
         DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' At Background priority the pending render and input work runs first, so the wait cursor and
+    ''' the toast are shown before the work goes on.
+    ''' </summary>
     Private Sub DoEvents()
         Me.Dispatcher.Invoke(Sub()
-                             End Sub)
+                             End Sub, System.Windows.Threading.DispatcherPriority.Background)
     End Sub
 
     Private Sub OnShowExportDialog(msg As ShowExportDialogMessage)

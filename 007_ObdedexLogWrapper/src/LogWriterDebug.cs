@@ -84,14 +84,16 @@ namespace Obdedex.LogWrapper {
 
     /// <summary>
     /// Every call increments Counter and overwrites all Last* values; a null ex clears
-    /// LastException.
+    /// LastException. Writers on several threads share OverallDebugInfo, so each call holds its lock.
     /// </summary>
     private static void SetInfo(LogWriterDebugInfo info, Exception ex, LogLevel level, String methodName, String logStatement) {
-      info.Counter += 1;
-      info.LastException = ex;
-      info.LastLogLevel = level;
-      info.LastMethodName = methodName;
-      info.LastLogStatement = logStatement;
+      lock (info) {
+        info.Counter += 1;
+        info.LastException = ex;
+        info.LastLogLevel = level;
+        info.LastMethodName = methodName;
+        info.LastLogStatement = logStatement;
+      }
     }
   }
 }
