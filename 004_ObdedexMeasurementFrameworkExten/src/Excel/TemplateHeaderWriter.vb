@@ -59,13 +59,13 @@ Namespace Excel
             ' unit.
             If unitFormat = 0 Then
                 Dim unitLabelToken As String = TokenConverter.ConvertToNewUnitColToken(dataItemInfo)
-                If unitLabelToken IsNot String.Empty Then
+                If unitLabelToken <> String.Empty Then
                     Dim unitNameRange As ExcelRange = NameNewRangeWithToken(unitLabelToken)
                     _excelInstance.InsertToRange("Unit", unitNameRange)
                 End If
             ElseIf unitFormat = ExportUnitFormat.Integrated Then
                 Dim unitToken As String = TokenConverter.ConvertToNewUnitToken(dataItemInfo)
-                If unitToken IsNot String.Empty Then
+                If unitToken <> String.Empty Then
                     Dim toBeNamedRange As ExcelRange = GetRangeAlongHeader(newCaptionRange, 2)
                     NameRangeWithToken(toBeNamedRange, unitToken)
                 End If

@@ -43,7 +43,7 @@ Namespace Excel
         ''' </summary>
         Public Shared Function ConvertToOldUnitToken(ByVal itemInfo As ExportDataItemInfo) As String
             Dim returnToken As String = String.Empty
-            If itemInfo.Unit IsNot Nothing AndAlso itemInfo.Unit IsNot String.Empty Then
+            If itemInfo.Unit IsNot Nothing AndAlso itemInfo.Unit <> String.Empty Then
                 returnToken = ConvertToOldToken(itemInfo) & "Unit"
             End If
             Return returnToken
@@ -51,7 +51,7 @@ Namespace Excel
 
         Public Shared Function ConvertToOldUnitColToken(ByVal itemInfo As ExportDataItemInfo) As String
             Dim returnToken As String = ConvertToOldUnitToken(itemInfo)
-            If returnToken IsNot String.Empty Then
+            If returnToken <> String.Empty Then
                 returnToken += "Col"
             End If
             Return returnToken
@@ -63,7 +63,7 @@ Namespace Excel
         ''' </summary>
         Public Shared Function ConvertToNewUnitColToken(ByVal itemInfo As ExportDataItemInfo) As String
             Dim returnToken As String = ConvertToNewUnitToken(itemInfo)
-            If returnToken IsNot String.Empty Then
+            If returnToken <> String.Empty Then
                 returnToken += "Col"
             End If
             Return returnToken
