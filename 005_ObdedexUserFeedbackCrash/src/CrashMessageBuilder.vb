@@ -112,10 +112,11 @@ Public Class CrashMessageBuilder
 			result = _exceptionOcurred.EndInvoke(ar)
 		Catch failure As Exception
 			' Then the report holds the exception and the failure, and the event is raised all the same.
+			Dim crash As Exception = CType(ar.AsyncState, Exception)
 			Dim msg As New StringBuilder
-			AddException(msg, CType(ar.AsyncState, Exception))
+			AddException(msg, crash)
 			AddException(msg, failure)
-			result = New CrashMessageBuilderResult With {.Heading = CType(ar.AsyncState, Exception).Message, .Message = msg, .LogFileContent = New StringBuilder, .IncludeFilesPaths = New Collection(Of String)}
+			result = New CrashMessageBuilderResult With {.Heading = crash.Message, .Message = msg, .LogFileContent = New StringBuilder, .IncludeFilesPaths = New Collection(Of String)}
 		End Try
 		' Set before the event is raised, so handlers can read Result as well as the event
 		' args.
