@@ -17,8 +17,8 @@ namespace Obdedex.LogWrapper {
       : base(fullClassName) {
     }
 
-    public FactoryObservingLogger(string fullClassName, ICanBuildALogWriter logWriterFactrory)
-      : base(fullClassName, logWriterFactrory) {
+    public FactoryObservingLogger(string fullClassName, ICanBuildALogWriter logWriterFactory)
+      : base(fullClassName, logWriterFactory) {
     }
 
     [MethodImpl(MethodImplOptions.NoInlining)]
@@ -28,8 +28,7 @@ namespace Obdedex.LogWrapper {
       // the logger.
       var frame = new StackFrame(2, false);
 
-      var currentClassName = frame.GetMethod().DeclaringType.FullName;
-      return currentClassName;
+      return frame.GetMethod().DeclaringType.FullName;
     }
   }
 }

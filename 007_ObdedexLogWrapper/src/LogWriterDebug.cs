@@ -44,7 +44,7 @@ namespace Obdedex.LogWrapper {
 
     public override void Log(Type wrapperType, LogLevel level, String logStatement, Exception ex) {
       // Resolved before either SetInfo call so both infos record the same method name.
-      dynamic methodName = GetMethodName(wrapperType);
+      string methodName = GetMethodName(wrapperType);
       SetInfo(DebugInfo, ex, level, methodName, logStatement);
       SetInfo(OverallDebugInfo, ex, level, methodName, logStatement);
     }
@@ -61,9 +61,7 @@ namespace Obdedex.LogWrapper {
       var wrapperFrame = new StackFrame(frameCountThatIsWrapperType + 1, false);
       var wrapperMethod = wrapperFrame.GetMethod();
 
-      var methodName = wrapperMethod.DeclaringType.FullName + "." + wrapperMethod.Name;
-
-      return methodName;
+      return wrapperMethod.DeclaringType.FullName + "." + wrapperMethod.Name;
     }
 
     /// <summary>

@@ -28,8 +28,7 @@ namespace Obdedex.LogWrapper
       // logger.
       var frame = new StackFrame(2, false);
 
-      var currentClassName = frame.GetMethod().DeclaringType.FullName;
-      return currentClassName;
+      return frame.GetMethod().DeclaringType.FullName;
     }
   }
 }

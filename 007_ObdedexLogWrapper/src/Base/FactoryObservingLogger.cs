@@ -39,9 +39,9 @@ namespace Obdedex.LogWrapper.Base
         /// Initializes a new instance of the <see cref="FactoryObservingLogger"/> class using the specified name and log writer factory.
         /// </summary>
         /// <param name="fullClassName">The name.</param>
-        /// <param name="logWriterFactrory">The log writer factrory.</param>
-        public FactoryObservingLogger(string fullClassName, ICanBuildALogWriter logWriterFactrory)
-            : base(fullClassName, logWriterFactrory)
+        /// <param name="logWriterFactory">The log writer factory.</param>
+        public FactoryObservingLogger(string fullClassName, ICanBuildALogWriter logWriterFactory)
+            : base(fullClassName, logWriterFactory)
         {
             Init();
         }
