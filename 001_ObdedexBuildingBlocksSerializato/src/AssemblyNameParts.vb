@@ -65,7 +65,7 @@ Public Class AssemblyNameParts
             sb.Append(", Culture=neutral")
         End If
 
-        If Not [String].IsNullOrEmpty(AssemblyKey) Then
+        If Not String.IsNullOrEmpty(AssemblyKey) Then
             sb.Append(", PublicKeyToken=")
             sb.Append(AssemblyKey)
         End If

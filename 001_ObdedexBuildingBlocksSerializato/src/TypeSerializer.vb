@@ -12,7 +12,7 @@ Public Class TypeSerializer
     End Sub
 
     Public Sub New(ByVal name As String, ByVal [namespace] As String, ByVal knownTypes As IEnumerable(Of Type))
-        If [String].IsNullOrEmpty(name) Then
+        If String.IsNullOrEmpty(name) Then
             Throw New ArgumentNullException("name")
         End If
         If [namespace] Is Nothing Then
@@ -35,7 +35,7 @@ Public Class TypeSerializer
             Throw New ArgumentNullException("graph")
         End If
 
-        Dim serializer = New DataContractSerializer(graph.[GetType](), _name, _nameSpace, _knownTypes)
+        Dim serializer = New DataContractSerializer(graph.GetType(), _name, _nameSpace, _knownTypes)
         serializer.WriteStartObject(writer, graph)
         ContractResolver.AddLiberalTypeAttributes(graph.GetType(), writer)
         serializer.WriteObjectContent(writer, graph)
@@ -44,8 +44,7 @@ Public Class TypeSerializer
 
     Public Function ReadObject(Of T)(ByVal reader As XmlReader) As T
         Dim serializer = New DataContractSerializer(GetType(T), _name, _nameSpace, _knownTypes)
-        Dim r = serializer.ReadObject(reader)
-        Return CType(r, T)
+        Return CType(serializer.ReadObject(reader), T)
     End Function
 
     Public Function ReadObject(ByVal reader As XmlReader, ByRef type As Type) As Object
@@ -60,8 +59,7 @@ Public Class TypeSerializer
 
         Dim serializer = New DataContractSerializer(type, _name, _nameSpace, _knownTypes)
 
-        Dim r = serializer.ReadObject(reader)
-        Return r
+        Return serializer.ReadObject(reader)
     End Function
 End Class
 
