@@ -13,7 +13,7 @@ Namespace Excel
             If TypeOf measurementItem.Value Is Date Then
                 Return measurementItem.Value
             End If
-            Dim itemFormat As Format = ExportFormatFactory.StandardFormats.Format(measurementItem)
+            Dim itemFormat As Format = StandardFormatFactory.StandardFormats.Format(measurementItem)
             If Not itemFormat.SupportsStringRepresentation Then
                 Return Nothing
             End If

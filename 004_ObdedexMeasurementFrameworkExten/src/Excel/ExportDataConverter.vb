@@ -62,7 +62,7 @@ Partial Public Class ExportDataConverter
     ''' </summary>
     Private Function GetUnitFromMeasurementItem(ByVal item As MeasurementItem) As String
         Dim unit As String = String.Empty
-        Dim measurementVisualization As Format = ExportFormatFactory.StandardFormats.Format(item)
+        Dim measurementVisualization As Format = StandardFormatFactory.StandardFormats.Format(item)
         If measurementVisualization.SupportsStringRepresentation Then
             Using formattedMeasurementItemForStringRepresentation = measurementVisualization.FormatToStringRepresentation(item, Globalization.CultureInfo.InvariantCulture)
                 unit = formattedMeasurementItemForStringRepresentation.Unit
@@ -83,8 +83,7 @@ Partial Public Class ExportDataConverter
             data = Double.Parse(stringData, Globalization.CultureInfo.InvariantCulture) / 100
         ElseIf stringData = "" Then
         Else
-            Dim dataWithCorrectCulture = Double.Parse(CStr(data), Globalization.CultureInfo.InvariantCulture)
-            data = dataWithCorrectCulture
+            data = Double.Parse(CStr(data), Globalization.CultureInfo.InvariantCulture)
         End If
         Return data
     End Function
@@ -104,20 +103,20 @@ Partial Public Class ExportDataConverter
     ''' always exported, whatever the profile says.
     ''' </summary>
     Private Function IsInExportProfile(ByVal measurementItem As MeasurementItem) As Boolean
-        Dim profile As MeasurementItemIdentifierTriple = measurementItem.IdentifierTriple
+        Dim itemTriple As MeasurementItemIdentifierTriple = measurementItem.IdentifierTriple
         Dim result As Boolean = False
         For Each triple As MeasurementItemIdentifierTriple In _settings.Triples
-            If (triple.DeviceType.LabelResource.Identifier = profile.DeviceType.LabelResource.Identifier And
-               triple.ItemType.LabelResource.Identifier = profile.ItemType.LabelResource.Identifier And
-               triple.SensorType.LabelResource.Identifier = profile.SensorType.LabelResource.Identifier) Then
+            If (triple.DeviceType.LabelResource.Identifier = itemTriple.DeviceType.LabelResource.Identifier And
+               triple.ItemType.LabelResource.Identifier = itemTriple.ItemType.LabelResource.Identifier And
+               triple.SensorType.LabelResource.Identifier = itemTriple.SensorType.LabelResource.Identifier) Then
                 result = True
             End If
         Next
-        If profile.ItemType.LabelResource.Identifier = "ItemTypeStartTime" Then
+        If itemTriple.ItemType.LabelResource.Identifier = "ItemTypeStartTime" Then
             result = True
         End If
 
-        If profile.ItemType.LabelResource.Identifier = "ItemTypeErrorMessage" Then
+        If itemTriple.ItemType.LabelResource.Identifier = "ItemTypeErrorMessage" Then
             result = True
         End If
         Return result

@@ -145,13 +145,13 @@ Partial Public Class InteropExcelWrapper
 
     Private Function GetAllNamedRanges() As Dictionary(Of String, ExcelRange)
         Dim namedRanges As New Dictionary(Of String, ExcelRange)
-        For Each rang As Microsoft.Office.Interop.Excel.Name In _excelInstance.Names
+        For Each definedName As Microsoft.Office.Interop.Excel.Name In _excelInstance.Names
             ' Names with broken references and names containing "Print", such as print areas, are
             ' skipped. Position is the top-left cell of the referenced range.
-            If rang.Value.Contains("!#REF!") = False Then
-                If Not rang.Name.Contains("Print") Then
-                    Dim tempRange As New ExcelRange With {.ParentName = rang.Name, .Value = CStr(rang.RefersToRange.Value), .Position = New ExcelRangePosition(rang.RefersToRange.Column, rang.RefersToRange.Row), .WorksheetName = rang.RefersToRange.Worksheet.Name}
-                    namedRanges.Add(rang.Name, tempRange)
+            If definedName.Value.Contains("!#REF!") = False Then
+                If Not definedName.Name.Contains("Print") Then
+                    Dim tempRange As New ExcelRange With {.ParentName = definedName.Name, .Value = CStr(definedName.RefersToRange.Value), .Position = New ExcelRangePosition(definedName.RefersToRange.Column, definedName.RefersToRange.Row), .WorksheetName = definedName.RefersToRange.Worksheet.Name}
+                    namedRanges.Add(definedName.Name, tempRange)
                 End If
             End If
         Next
@@ -160,11 +160,11 @@ Partial Public Class InteropExcelWrapper
 
     Private Function GetAllNamedRanges(ByVal worksheet As Microsoft.Office.Interop.Excel.Worksheet) As Dictionary(Of String, ExcelRange)
         Dim namedRanges As New Dictionary(Of String, ExcelRange)
-        For Each rang As Microsoft.Office.Interop.Excel.Name In worksheet.Names
-            If rang.Value.Contains("!#REF!") = False Then
-                If Not rang.Name.Contains("Print") Then
-                    Dim tempRange As New ExcelRange With {.ParentName = rang.Name, .Value = CStr(rang.RefersToRange.Value), .Position = New ExcelRangePosition(rang.RefersToRange.Column, rang.RefersToRange.Row), .WorksheetName = worksheet.Name}
-                    namedRanges.Add(rang.Name, tempRange)
+        For Each definedName As Microsoft.Office.Interop.Excel.Name In worksheet.Names
+            If definedName.Value.Contains("!#REF!") = False Then
+                If Not definedName.Name.Contains("Print") Then
+                    Dim tempRange As New ExcelRange With {.ParentName = definedName.Name, .Value = CStr(definedName.RefersToRange.Value), .Position = New ExcelRangePosition(definedName.RefersToRange.Column, definedName.RefersToRange.Row), .WorksheetName = worksheet.Name}
+                    namedRanges.Add(definedName.Name, tempRange)
                 End If
             End If
         Next

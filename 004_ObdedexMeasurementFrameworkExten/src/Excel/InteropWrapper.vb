@@ -39,7 +39,7 @@ Namespace Excel
         Public Sub OpenExcelApplication(ByVal settings As Settings.Excel)
             Dim modus As ModusBase = settings.SelectedModus
             Try
-                Select Case modus.[GetType]()
+                Select Case modus.GetType()
                     Case GetType(NewFile)
                         OpenExcelApplication()
                     Case GetType(Template)
@@ -73,7 +73,7 @@ Namespace Excel
 
             ' A Target of an unlisted type, including another Stream, opens nothing and returns
             ' quietly.
-            Select Case streamModus.Target.[GetType]()
+            Select Case streamModus.Target.GetType()
                 Case GetType(NewFile)
                     OpenExcelApplication()
                     Return

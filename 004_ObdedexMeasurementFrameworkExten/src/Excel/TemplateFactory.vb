@@ -251,8 +251,8 @@ Namespace Excel
 
             If app.Names.Count > 0 And dictionary IsNot Nothing Then
                 For Each n As XlInterop.Name In app.Names
-                    For Each kvPair In dictionary.Values
-                        For Each itemType In kvPair
+                    For Each itemTypes In dictionary.Values
+                        For Each itemType In itemTypes
                             ' This is a case-sensitive substring test: "ItemTypeIndex" becomes
                             ' "Index", which also matches a name like "SensorIndexUnit".
                             If n.Name.Contains(itemType.LabelResource.Identifier.Replace("ItemType", "")) Then

@@ -25,39 +25,39 @@ Namespace Excel
         ''' Writes the caption, the sensor label and the unit handling for one item.
         ''' </summary>
         Private Sub WriteHeaderToRange(ByVal dataItemInfo As ExportDataItemInfo, ByVal unitFormat As ExportUnitFormat, ByVal useHierarchicalIndex As Boolean)
-            Dim seemsLikeStringSucks As String
+            Dim cellText As String
 
             ' Only one kind of index column is written: the hierarchical index when
             ' useHierarchicalIndex is set, otherwise the plain index.
             If (useHierarchicalIndex AndAlso dataItemInfo.Type = "ItemTypeIndex") OrElse (Not useHierarchicalIndex AndAlso dataItemInfo.Type = "MeasurementHierarchicalIndex") Then
                 Return
             End If
-            Dim label As String
-            label = TokenConverter.ConvertToNewToken(dataItemInfo)
+            Dim token As String
+            token = TokenConverter.ConvertToNewToken(dataItemInfo)
 
             Dim newCaptionRange As ExcelRange
             ' Reuses a range the template already names with this token, otherwise takes the next
             ' empty range.
-            newCaptionRange = NameNewRangeWithToken(label)
+            newCaptionRange = NameNewRangeWithToken(token)
 
             If dataItemInfo.Type = "ItemTypeStartTime" Then
                 ' The start-time column gets only a caption and no sensor label cell. A Nothing
                 ' label is written as an empty string.
-                seemsLikeStringSucks = If(dataItemInfo.Label <> Nothing, dataItemInfo.Label, "")
-                _excelInstance.InsertToRange(seemsLikeStringSucks, newCaptionRange)
+                cellText = If(dataItemInfo.Label <> Nothing, dataItemInfo.Label, "")
+                _excelInstance.InsertToRange(cellText, newCaptionRange)
             Else
                 _excelInstance.InsertToRange(dataItemInfo.Label, newCaptionRange)
                 Dim sensorTitleCell As ExcelRange
                 ' The sensor label goes one step past the caption, and the integrated unit two steps.
                 sensorTitleCell = GetRangeAlongHeader(newCaptionRange, 1)
-                seemsLikeStringSucks = If(dataItemInfo.SensorLabel <> Nothing, dataItemInfo.SensorLabel, "")
-                _excelInstance.InsertToRange(seemsLikeStringSucks, sensorTitleCell)
+                cellText = If(dataItemInfo.SensorLabel <> Nothing, dataItemInfo.SensorLabel, "")
+                _excelInstance.InsertToRange(cellText, sensorTitleCell)
             End If
 
-            ' Format value 0 gives the unit its own named range, labelled "Unit". Integrated only
+            ' Separated gives the unit its own named range, labelled "Unit". Integrated only
             ' names the cell two steps past the caption with the unit token. Other formats add no
             ' unit.
-            If unitFormat = 0 Then
+            If unitFormat = ExportUnitFormat.Separated Then
                 Dim unitLabelToken As String = TokenConverter.ConvertToNewUnitColToken(dataItemInfo)
                 If unitLabelToken <> String.Empty Then
                     Dim unitNameRange As ExcelRange = NameNewRangeWithToken(unitLabelToken)
