@@ -322,12 +322,12 @@ Public Class CrashMessageBuilder
 	End Sub
 
 	Private Shared Sub OutputException(ByVal s As StringBuilder, ByVal ex As Exception)
-		s.Append(ex.[GetType]().ToString())
+		s.Append(ex.GetType().ToString())
 		s.Append(": ")
 		s.AppendLine(ex.Message)
 		If ex.Source IsNot Nothing Then
 			s.AppendLine()
-			s.AppendLine(ex.[Source])
+			s.AppendLine(ex.Source)
 		End If
 		If ex.TargetSite IsNot Nothing Then
 			s.AppendLine(ex.TargetSite.ToString())
@@ -353,8 +353,7 @@ Public Class CrashMessageBuilder
 	End Sub
 
 	Private Shared Function AddLog() As Collection(Of String)
-		Dim result As Collection(Of String) = GetNLogTargetFileNames()
-		Return result
+		Return GetNLogTargetFileNames()
 	End Function
 
 	Private Shared Function GetNLogTargetFileNames() As Collection(Of String)
@@ -391,9 +390,9 @@ Public Class CrashMessageBuilder
 	End Sub
 
 	Private Shared Sub LogTargetHandling(ByVal s As StringBuilder, ByVal t As Target)
-		s.Append(t.[GetType]().ToString() & " - " & t.Name)
+		s.Append(t.GetType().ToString() & " - " & t.Name)
 		' process only FileTargtets
-		If t.[GetType]() Is GetType(FileTarget) Then
+		If t.GetType() Is GetType(FileTarget) Then
 			Dim fileTarget As FileTarget = CType(t, FileTarget)
 			s.Append(String.Format(CultureInfo.InvariantCulture, ": " & vbCrLf & vbTab & " {0} " & vbCrLf & vbTab & " ({1})", fileTarget.FileName, GetRealNLogFilename(fileTarget.FileName.ToString())) & vbCrLf)
 		Else
@@ -460,20 +459,19 @@ Public Class CrashMessageBuilder
 		Dim exceptionName As XName = ns.GetName("Exception")
 		Dim loadedAssembliesName As XName = ns.GetName("LoadedAssemblies")
 		Dim initInfoName As XName = ns.GetName("InitInfo")
-		Dim refenrenceAssemblies As XName = ns.GetName("ReferencedAssemblies")
+		Dim referencedAssemblies As XName = ns.GetName("ReferencedAssemblies")
 		Dim dotNetVersion As XName = ns.GetName("DotNetVersion")
 		Dim systemInfo As XName = ns.GetName("SystemInfo")
 		Dim applicationInfo As XName = ns.GetName("ApplicationInfo")
 		Dim loggingInfo As XName = ns.GetName("Logging")
 		Dim logFilePath As XName = ns.GetName("LogFilePath")
-		Dim sException As New StringBuilder, sLoadedAssemblies As New StringBuilder, sReferencedAssemblies As New StringBuilder, sLog As New StringBuilder, sGeneralSystem As New StringBuilder, sApplication As New StringBuilder, sLogFilePath As New StringBuilder
+		Dim sException As New StringBuilder, sLoadedAssemblies As New StringBuilder, sReferencedAssemblies As New StringBuilder, sDotNetVersion As New StringBuilder, sGeneralSystem As New StringBuilder, sApplication As New StringBuilder, sLogFilePath As New StringBuilder
 
 		AddException(sException, ex)
 		AddLoadedAssemblies(sLoadedAssemblies)
 		AddInitInfo(sReferencedAssemblies, _initResult.ReferencedAssemblies)
 		AddInitInfo(sGeneralSystem, _initResult.GeneralSystem)
-		' The DotNetVersion element receives the framework versions section.
-		AddInitInfo(sLog, _initResult.DotNetVersion)
+		AddInitInfo(sDotNetVersion, _initResult.DotNetVersion)
 		AddApplicationSettings(sApplication)
 		AddLogFilePath(sLogFilePath)
 
@@ -490,7 +488,7 @@ Public Class CrashMessageBuilder
 		End If
 
 		Dim result As New XDocument(New XDeclaration("1.0", "utf-8", "yes"))
-		result.Add(New XElement(crashMessageName, New XElement(headerName, New XElement(messageName, message), New XElement(innerMessageName, innerMessage)), New XElement(contentName, New XElement(exceptionName, sException), New XElement(loadedAssembliesName, sLoadedAssemblies), New XElement(initInfoName, New XElement(refenrenceAssemblies, sReferencedAssemblies), New XElement(dotNetVersion, sLog)), New XElement(systemInfo, sGeneralSystem), New XElement(applicationInfo, sApplication), New XElement(loggingInfo, New XElement(logFilePath, sLogFilePath)))))
+		result.Add(New XElement(crashMessageName, New XElement(headerName, New XElement(messageName, message), New XElement(innerMessageName, innerMessage)), New XElement(contentName, New XElement(exceptionName, sException), New XElement(loadedAssembliesName, sLoadedAssemblies), New XElement(initInfoName, New XElement(referencedAssemblies, sReferencedAssemblies), New XElement(dotNetVersion, sDotNetVersion)), New XElement(systemInfo, sGeneralSystem), New XElement(applicationInfo, sApplication), New XElement(loggingInfo, New XElement(logFilePath, sLogFilePath)))))
 		Return result
 	End Function
 #End Region

@@ -11,7 +11,7 @@ Public Class CrashWindowForms
 
 	End Sub
 
-	Private Event Closed1 As EventHandler Implements ICrashWindow.Closed
+	Private Event ICrashWindowClosed As EventHandler Implements ICrashWindow.Closed
 
 	Public Event CopyToClipboard As EventHandler
 
@@ -79,10 +79,10 @@ Public Class CrashWindowForms
 	End Sub
 
 	''' <summary>
-	''' Named Message1 because Message is already taken by the String property. This property
-	''' implements ICrashWindow.Message.
+	''' Message is already taken by the String property, so ICrashWindow.Message is implemented
+	''' under this name, as in the WPF window.
 	''' </summary>
-	ReadOnly Property Message1 As System.Xml.Linq.XDocument Implements ICrashWindow.Message
+	ReadOnly Property Message_XDocument As System.Xml.Linq.XDocument Implements ICrashWindow.Message
 		Get
 			Return _xmlView
 		End Get
@@ -93,7 +93,7 @@ Public Class CrashWindowForms
 	End Sub
 
 	Private Sub CrashWindowFormsClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-		RaiseEvent Closed1(Me, e)
+		RaiseEvent ICrashWindowClosed(Me, e)
 	End Sub
 
 	Private Sub ButtonDontSendReportClick(sender As Object, e As EventArgs) Handles ButtonDontSendReport.Click

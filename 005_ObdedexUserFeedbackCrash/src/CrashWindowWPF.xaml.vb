@@ -210,7 +210,7 @@ Partial Public Class CrashWindowWPF
         opacityAnimation.To = 0
         opacityAnimation.Duration = animDuration
 
-        DirectCast(Me, UIElement).BeginAnimation(FrameworkElement.HeightProperty, anim)
+        Me.BeginAnimation(FrameworkElement.HeightProperty, anim)
         AnimatedExpander.Content.BeginAnimation(UIElement.OpacityProperty, opacityAnimation)
         Me.MinHeight = 270
     End Sub
@@ -231,7 +231,7 @@ Partial Public Class CrashWindowWPF
         opacityAnimation.To = 1
         opacityAnimation.Duration = animDuration
 
-        DirectCast(Me, UIElement).BeginAnimation(FrameworkElement.HeightProperty, anim)
+        Me.BeginAnimation(FrameworkElement.HeightProperty, anim)
         AnimatedExpander.Content.BeginAnimation(UIElement.OpacityProperty, opacityAnimation)
         DetailViewContainer.Height = 217
     End Sub
