@@ -98,12 +98,12 @@ Public Class MatrixItemUserControl
         End If
     End Sub
 
-    Private Sub grid_MouseEnter(sender As Object, e As MouseEventArgs) Handles DragDropGrip.MouseEnter
+    Private Sub DragDropGrip_MouseEnter(sender As Object, e As MouseEventArgs) Handles DragDropGrip.MouseEnter
         ' Cursor comes from a TextBlock resource; another type under that key fails this cast.
         DragDropGrip.Cursor = CType(Me.Resources("CursorOpenHand"), TextBlock).Cursor
     End Sub
 
-    Private Sub grid_MouseLeave(sender As Object, e As MouseEventArgs) Handles DragDropGrip.MouseLeave
+    Private Sub DragDropGrip_MouseLeave(sender As Object, e As MouseEventArgs) Handles DragDropGrip.MouseLeave
         DragDropGrip.Cursor = Nothing
     End Sub
 
@@ -118,9 +118,9 @@ Public Class MatrixItemUserControl
     End Sub
 
     Private Function CanCopy() As Boolean
-        Dim duh As Boolean = False
-        If Not String.IsNullOrWhiteSpace(TextBlockValue.Text) Then duh = True
-        Return duh
+        Dim result As Boolean = False
+        If Not String.IsNullOrWhiteSpace(TextBlockValue.Text) Then result = True
+        Return result
     End Function
 
     ''' <summary>

@@ -65,7 +65,7 @@ Public Class SpreadsheetExportDialog
 
 #Region "Window"
 
-    Private Sub ExpertExportDialogClosed(sender As Object, e As System.EventArgs) Handles MyBase.Closed
+    Private Sub SpreadsheetExportDialogClosed(sender As Object, e As System.EventArgs) Handles MyBase.Closed
         ' No SpreadSheetModel means the window closed without OK, which counts as cancel.
         If _viewModel.SpreadSheetModel Is Nothing Then
             _viewModel.CancelCommand.Execute(Me)

@@ -4,7 +4,7 @@ Option Strict On
 Imports Talbelia.AccuGold.ViewModel
 
 ''' <summary>
-''' Interaction logic for MeasurementImportExportView.xaml
+''' Interaction logic for MeasurementTabView.xaml
 ''' </summary>
 Public NotInheritable Class MeasurementTabView
     Private ReadOnly _viewModel As MeasurementTabViewModel
