@@ -112,7 +112,7 @@ Public Class MatrixItemUserControl
         Clipboard.SetText(TextBlockValue.Text + vbTab + TextBlockUnit.Text)
 
         ' Auto-hides after two seconds; shown by whoever registered for ShowToastMessage.
-        Dim toast = New ToastInfo("Value was saved to clipboard", ToastClosingMode.AutoHide()) With {.AutoHideTimeoutInSeconds = 2}
+        Dim toast = New ToastInfo("Value was saved to clipboard", ToastClosingMode.AutoHide) With {.AutoHideTimeoutInSeconds = 2}
         Dim message As New ShowToastMessage() With {.Toast = toast}
         Messenger.Default.Send(message)
     End Sub

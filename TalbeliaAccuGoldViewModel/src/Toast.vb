@@ -7,15 +7,12 @@ Namespace ViewModel.Toast
     ''' <summary>
     ''' How a toast goes away.
     ''' </summary>
-    Public NotInheritable Class ToastClosingMode
-        Private Sub New()
-        End Sub
-
+    Public Enum ToastClosingMode
         ''' <summary>
         ''' The toast hides itself after its AutoHideTimeoutInSeconds.
         ''' </summary>
-        Public Shared ReadOnly Property AutoHide As New ToastClosingMode()
-    End Class
+        AutoHide
+    End Enum
 
     Public Class ToastInfo
         Public ReadOnly Property Text As String
@@ -69,7 +66,7 @@ Namespace ViewModel.Toast
             _isVisible = True
             RaisePropertyChanged("Text")
             RaisePropertyChanged("IsVisible")
-            If message.Toast.ClosingMode Is ToastClosingMode.AutoHide Then
+            If message.Toast.ClosingMode = ToastClosingMode.AutoHide Then
                 _hideTimer = New Timer(Sub(state) Hide(), Nothing, message.Toast.AutoHideTimeoutInSeconds * 1000, Timeout.Infinite)
             End If
         End Sub

@@ -266,7 +266,7 @@ Public Class ViewModelTests
     <Fact>
     Public Sub ToastShowsAndHidesByItselfOrOnRequest()
         Dim toast As New ToastViewModel()
-        Messenger.Default.Send(New ShowToastMessage With {.Toast = New ToastInfo("Saved", ToastClosingMode.AutoHide()) With {.AutoHideTimeoutInSeconds = 1}})
+        Messenger.Default.Send(New ShowToastMessage With {.Toast = New ToastInfo("Saved", ToastClosingMode.AutoHide) With {.AutoHideTimeoutInSeconds = 1}})
         Assert.True(toast.IsVisible)
         Assert.Equal("Saved", toast.Text)
         Thread.Sleep(1500)
